@@ -1,0 +1,8 @@
+Namespace ASP
+
+    ' The site's application class, that the page's designer file names.
+    Public Class global_asax
+        Inherits System.Web.HttpApplication
+    End Class
+
+End Namespace
