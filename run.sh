@@ -4,7 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 ROOT=$PWD MODE=${1:?usage: ./run.sh start|test} PG_PORT=55432 FCGI_PORT=9045 HTTP_PORT=8045
-RUN=$ROOT/.run/$MODE
+RUN=$ROOT/.run/$MODE PG=/var/lib/postgresql/crossmatch-$MODE
 URL=http://127.0.0.1:$HTTP_PORT/
 
 dpkg -s mono-devel mono-fastcgi-server4 nginx-light postgresql >/dev/null 2>&1 || {
@@ -14,18 +14,18 @@ PGBIN=$(ls -d /usr/lib/postgresql/*/bin | tail -1)
 
 stop() {
     kill "$(cat "$RUN/nginx.pid")" "$(cat "$RUN/fcgi.pid")" 2>/dev/null || true
-    su postgres -c "$PGBIN/pg_ctl -D $RUN/pg -m fast stop" >/dev/null || true
+    su postgres -c "$PGBIN/pg_ctl -D $PG -m fast stop" >/dev/null || true
 }
-if [ "$MODE" = test ]; then rm -rf "$RUN"; trap stop EXIT; fi
+if [ "$MODE" = test ]; then rm -rf "$RUN" "$PG"; trap stop EXIT; fi
 mkdir -p "$RUN"
 
 NEW=""
-if [ ! -d "$RUN/pg" ]; then
-    mkdir "$RUN/pg" && chown postgres "$RUN/pg"
-    su postgres -c "$PGBIN/initdb -A trust -U postgres -D $RUN/pg" >/dev/null
+if [ ! -d "$PG" ]; then
+    mkdir "$PG" && chown postgres "$PG"
+    su postgres -c "$PGBIN/initdb -A trust -U postgres -D $PG" >/dev/null
     NEW=1
 fi
-su postgres -c "$PGBIN/pg_ctl -D $RUN/pg -o '-k $RUN/pg -p $PG_PORT -c listen_addresses=127.0.0.1' -l $RUN/pg/server.log -w start" >/dev/null
+su postgres -c "$PGBIN/pg_ctl -D $PG -o '-k $PG -p $PG_PORT -c listen_addresses=127.0.0.1' -l $PG/server.log -w start" >/dev/null
 if [ -n "$NEW" ]; then
     psql -q -h 127.0.0.1 -p $PG_PORT -U postgres -c "CREATE DATABASE bloodbank"
     psql -q -h 127.0.0.1 -p $PG_PORT -U postgres -d bloodbank -v ON_ERROR_STOP=1 -f src/App_Data/schema.sql

@@ -4,16 +4,14 @@
 <head id="Head1" runat="server">
     <title>Crossmatch marking</title>
     <script>
+        function $(selector) { return document.querySelector(selector); }
         function SetDialog() { document.getElementById('divRequests').style.display = 'block'; }
         function ShowError(title, message) { document.getElementById('divMessage').innerText = title + ': ' + message; }
         function OpenCancel(bagNo) {
             if (!confirm('Cancel the crossmatch marking of bag ' + bagNo + '?')) return;
-            fetch('CrossMatchMarking.aspx/ConfirmCancel', {
-                method: 'POST', headers: { 'Content-Type': 'application/json; charset=utf-8' },
-                body: JSON.stringify({ Slno: document.getElementById('HidCancelSlno').value })
-            }).then(function (r) { return r.json(); }).then(function (r) {
-                if (r.d == 'S') document.getElementById('BtnShow').click();
-                else ShowError('Error', r.d == 'E' ? 'Session expired, please sign in again' : 'Failed to cancel marking');
+            PageMethods.ConfirmCancel(document.getElementById('HidCancelSlno').value, function (result) {
+                if (result == 'S') document.getElementById('BtnShow').click();
+                else ShowError('Error', result == 'E' ? 'Session expired, please sign in again' : 'Failed to cancel marking');
             });
         }
     </script>

@@ -95,6 +95,7 @@ Public Class CrossMatchMarkingTests
         Assert.Equal("{""d"":""S""}", page.ConfirmCancel(slno))
         Assert.DoesNotContain("<td>BAG201</td>", page.PostBack("BtnShow"))
         Assert.Equal("{""d"":""F""}", page.ConfirmCancel(slno))
+        Assert.Contains("ShowError('Info','Data saved ')", page.MarkBag("BAG201"))
     End Sub
 
     <Fact>
