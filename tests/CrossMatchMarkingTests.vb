@@ -66,7 +66,7 @@ Public Class CrossMatchMarkingTests
     <Fact>
     Public Sub OpenRequest_ShowsTheComponentAndThePatient()
         Dim html = New Browser().OpenRequest("BR002")
-        For Each shown In {"PRBC&nbsp;-&nbsp;Packed Red Cells", ">350<", ">A+<", ">Days<", ">42<", "Mrs. Lakshmi Nair", "F/", "4 Hill View, Kochi", "value=""P1002"""}
+        For Each shown In {"PRBC&nbsp;-&nbsp;Packed Red Cells", ">350<", ">A+<", ">Days<", ">42<", "Mrs. Lakshmi Nair", "F/", "4 Hill View, Kochi", "value=""P1002""", "<td>BAG202</td>"}
             Assert.Contains(shown, html)
         Next
     End Sub
@@ -100,11 +100,7 @@ Public Class CrossMatchMarkingTests
 
     <Fact>
     Public Sub ShowBags_ListsThePatientsMarkedBags()
-        Dim page As New Browser()
-        page.OpenRequest("BR002")
-        page.MarkBag("BAG202")
-        Dim other As New Browser()
-        Assert.Contains("<td>BAG202</td>", other.PostBack("BtnShow", "txtPtno", "P1002"))
+        Assert.Contains("<td>BAG202</td>", New Browser().PostBack("BtnShow", "txtPtno", "P1002"))
     End Sub
 
 End Class

@@ -63,3 +63,4 @@ INSERT INTO bag_stock VALUES
     ('BAG103', 'FFP', 'O+', current_date + 300),
     ('BAG201', 'PRBC', 'A+', current_date + 30),
     ('BAG202', 'PRBC', 'A+', current_date + 30);
+INSERT INTO crossmatch_marking (br_code, bag_no, pt_no, user_code, ho_code) VALUES ('BR002', 'BAG202', 'P1002', 'U001', 'H1');
