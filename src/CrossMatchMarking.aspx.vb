@@ -39,6 +39,8 @@ Partial Class BloodBank_CrossMatchMarking
                 Return "F"
             End If
         Catch ex As Exception
+            Dim _gen As New GenFunction()
+            _gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl(), ex, "", "")
         Finally
 
         End Try
@@ -122,11 +124,11 @@ Partial Class BloodBank_CrossMatchMarking
 
 
                     Dim _patDetailDt As DataTable = _bloodBankBLL.getPatinetSearchInfo(" and P.pt_no='" & dt.Rows(0)("PatientID").ToString.Replace("'", "''") & "' ", Session("HoCode"))
+                    txtPtno.Value = dt.Rows(0)("PatientID")
                     If _patDetailDt.Rows.Count > 0 Then
-                        txtPtno.Value = dt.Rows(0)("PatientID")
-                        divadd.InnerHtml = _patDetailDt.Rows(0)("ADDRESS")
-                        divName.InnerHtml = _patDetailDt.Rows(0)("Salutation") & " " & _patDetailDt.Rows(0)("FIRSTNAME")
-                        divgender.InnerHtml = _patDetailDt.Rows(0)("PTC_SEX") & "/" & _patDetailDt.Rows(0)("Age")
+                        divadd.InnerHtml = Server.HtmlEncode(_patDetailDt.Rows(0)("ADDRESS"))
+                        divName.InnerHtml = Server.HtmlEncode(_patDetailDt.Rows(0)("Salutation") & " " & _patDetailDt.Rows(0)("FIRSTNAME"))
+                        divgender.InnerHtml = Server.HtmlEncode(_patDetailDt.Rows(0)("PTC_SEX") & "/" & _patDetailDt.Rows(0)("Age"))
                     End If
 
                     LoadCrossmatchingData(dt.Rows(0)("PatientID"))

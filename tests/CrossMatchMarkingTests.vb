@@ -66,7 +66,7 @@ Public Class CrossMatchMarkingTests
     <Fact>
     Public Sub OpenRequest_ShowsTheComponentAndThePatient()
         Dim html = New Browser().OpenRequest("BR002")
-        For Each shown In {"PRBC&nbsp;-&nbsp;Packed Red Cells", ">350<", ">A+<", ">Days<", ">42<", "Mrs. Lakshmi Nair", "F/", "4 Hill View, Kochi", "value=""P1002""", "<td>BAG202</td>"}
+        For Each shown In {"PRBC&nbsp;-&nbsp;Packed Red Cells", ">350<", ">A+<", ">Days<", ">42<", "Mrs. Lakshmi Nair", "F/", "4 Hill View, Temple Rd &amp; Market Jn, Kochi", "value=""P1002""", "<td>BAG202</td>"}
             Assert.Contains(shown, html)
         Next
     End Sub

@@ -49,7 +49,7 @@ INSERT INTO blood_component VALUES
     ('FFP', 'Fresh Frozen Plasma', 200, 'Days', 365);
 INSERT INTO patient VALUES
     ('P1001', 'Mr.', 'Arun Kumar', 'M', '1980-04-12', '12 Lake Road, Kochi', 'H1'),
-    ('P1002', 'Mrs.', 'Lakshmi Nair', 'F', '1992-09-30', '4 Hill View, Kochi', 'H1'),
+    ('P1002', 'Mrs.', 'Lakshmi Nair', 'F', '1992-09-30', '4 Hill View, Temple Rd & Market Jn, Kochi', 'H1'),
     ('P2001', 'Mr.', 'Joseph Mathew', 'M', '1975-01-20', '8 Beach Road, Alappuzha', 'H2');
 INSERT INTO blood_request VALUES
     ('BR001', 'P1001', 'H1', 'O+', true),
