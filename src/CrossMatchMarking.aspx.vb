@@ -24,16 +24,12 @@ Partial Class BloodBank_CrossMatchMarking
 
     <WebMethod()>
     Public Shared Function ConfirmCancel(Slno As String) As String
-        Dim result As Boolean
-
         Try
-            Dim _bloodBankBLL As BloodBankBLL
-            _bloodBankBLL = New BloodBankBLL()
+            Dim _bloodBankBLL As New BloodBankBLL()
             If IsNothing(System.Web.HttpContext.Current.Session("UserCode")) Then
                 Return "E"
             End If
-            result = _bloodBankBLL.CancelMrkedCrossMatchBag(Slno)
-            If result = True Then
+            If _bloodBankBLL.CancelMrkedCrossMatchBag(Slno) Then
                 Return "S"
             Else
                 Return "F"
@@ -41,8 +37,6 @@ Partial Class BloodBank_CrossMatchMarking
         Catch ex As Exception
             Dim _gen As New GenFunction()
             _gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl(), ex, "", "")
-        Finally
-
         End Try
         Return "F"
 
@@ -54,8 +48,7 @@ Partial Class BloodBank_CrossMatchMarking
         Dim _gen As New GenFunction
         Try
             Dim _bloodBankBLL As New BloodBankBLL
-            Dim _dt As New DataTable
-            _dt = _bloodBankBLL.GetMiddleDataBloodRequests("", Trim(Session("HoCode")), "")
+            Dim _dt As DataTable = _bloodBankBLL.GetMiddleDataBloodRequests("", Trim(Session("HoCode")), "")
             If _dt.Rows.Count > 0 Then
                 _dt.Columns.Add("SLNO").SetOrdinal(0)
                 rptBloodBagStock.DataSource = _dt
@@ -77,7 +70,6 @@ Partial Class BloodBank_CrossMatchMarking
 
     Public Sub InitializeContents()
         Try
-            Dim objBloodBankBLL As New BloodBankBLL
             If Request("tabtoshow") = "second" Then
                 RunScript("$('#LiOne').removeClass('active');$('#LiTwo').addClass('active');", True)
                 RunScript("$('#tab_5_contents').removeClass('tab_contents_active');$('#tab_grid_contents').addClass('tab_contents_active');", True)
@@ -108,10 +100,9 @@ Partial Class BloodBank_CrossMatchMarking
         Try
 
             If e.CommandName = "EditItem" Then
-                Dim dt As New DataTable
                 Dim _bloodBankBLL As New BloodBankBLL
                 Dim key() = e.CommandArgument.ToString.Trim.Split("?"c)
-                dt = _bloodBankBLL.GetMiddleDataBloodRequests(key(0).Trim, Session("HoCode"), " and C.BC_CODE='" + key(1).Trim.Replace("'", "''") + "' ")
+                Dim dt As DataTable = _bloodBankBLL.GetMiddleDataBloodRequests(key(0).Trim, Session("HoCode"), " and C.BC_CODE='" + key(1).Trim.Replace("'", "''") + "' ")
                 If dt.Rows.Count > 0 Then
                     divcomp.InnerHtml = dt.Rows(0)("RequstedComponents").ToString().Replace("-nbsp-", "&nbsp;-&nbsp;").Replace(",", ", ")
                     divbagVolume.InnerHtml = dt.Rows(0)("BCN_DEFAULTBLOODVOLUME")
@@ -143,10 +134,8 @@ Partial Class BloodBank_CrossMatchMarking
     End Sub
 
     Private Sub LoadCrossmatchingData(ByVal ptno As String)
-        Dim dt As New DataTable
         Dim _bloodBankBLL As New BloodBankBLL
-        Dim _result As Object = _bloodBankBLL.GetLoadCrossMatchMarking(ptno)
-        RptMarkingbags.DataSource = _result
+        RptMarkingbags.DataSource = _bloodBankBLL.GetLoadCrossMatchMarking(ptno)
         RptMarkingbags.DataBind()
     End Sub
 
@@ -173,9 +162,7 @@ Partial Class BloodBank_CrossMatchMarking
                 .UserCode = Session("UserCode")
                 .MHCode = Session("HoCode")
             End With
-            Dim _result As Char = "F"c
-
-            _result = _bloodBankBLL.SaveCrossMatchMarking(_bbCrossMatchReservationDto, "S"c)
+            Dim _result As Char = _bloodBankBLL.SaveCrossMatchMarking(_bbCrossMatchReservationDto, "S"c)
             If _result = "F" Then
                 _gen.RunScript(Me, "ShowError('Error','Failed to save crossmatch marking ');", True)
                 txtBloodBag.Focus()
@@ -196,8 +183,7 @@ Partial Class BloodBank_CrossMatchMarking
 
     Protected Sub RptMarkingbags_ItemCommand(source As Object, e As System.Web.UI.WebControls.RepeaterCommandEventArgs) Handles RptMarkingbags.ItemCommand
         If e.CommandName = "EditItem" Then
-            Dim key As String = e.CommandArgument.ToString()
-            Dim keys() As String = key.Split(";"c)
+            Dim keys() As String = e.CommandArgument.ToString().Split(";"c)
             HidCancelSlno.Value = keys(0)
             _gen.RunScript(Me, "OpenCancel('" + keys(1) + "');", True)
 
