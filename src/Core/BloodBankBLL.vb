@@ -24,7 +24,7 @@ Namespace Cylaza.Sysatro.CAS.Core
         End Function
 
         ' The patient's bags that are marked for crossmatch and not cancelled.
-        Public Function GetLoadCrossMatchMarking(ByVal patientNo As String) As Object
+        Public Function GetLoadCrossMatchMarking(ByVal patientNo As String) As DataTable
             Return Query("SELECT M.slno AS SLNO, M.bag_no AS BagNo, C.bc_name AS Component, S.bloodgroup AS BloodGroup, " &
                 "to_char(S.expiry, 'DD-MM-YYYY') AS Expiry FROM crossmatch_marking M JOIN bag_stock S ON S.bag_no = M.bag_no " &
                 "JOIN blood_component C ON C.bc_code = S.bc_code WHERE M.pt_no = @pt AND NOT M.cancelled ORDER BY M.slno",
